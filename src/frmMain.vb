@@ -360,6 +360,11 @@ Friend Class frmMain
 
     Private Sub EnableControls(Optional ByVal disableAll As Boolean = False)
         Try
+            ' Start is enabled only while an ID has been typed, as in txtName_TextChanged.
+            cmdOK.Enabled = Not disableAll AndAlso txtName.Text.Length > 0
+            txtName.Enabled = Not disableAll
+            cmdReport.Enabled = Not disableAll
+            cmdClose.Enabled = Not disableAll
         Catch : End Try
     End Sub
 
