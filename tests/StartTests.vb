@@ -1,16 +1,11 @@
-Imports System.Globalization
-Imports System.Threading
-
 Public Class StartTests
 
     <Fact>
     Public Sub OpensWithTheTextsOfTheUserLanguage()
-        Dim before As CultureInfo = Thread.CurrentThread.CurrentUICulture
-        Try
-            For Each lang In {"de-DE|Schließen|Bericht", "en-US|Close|Report"}
-                Dim expected As String() = lang.Split("|"c)
-                Thread.CurrentThread.CurrentUICulture = New CultureInfo(expected(0))
-                Ui.Drive(AddressOf frmMain.Main,
+        For Each lang In {"de-DE|Schließen|Bericht", "en-US|Close|Report"}
+            Dim expected As String() = lang.Split("|"c)
+            Ui.InLanguage(expected(0),
+                Sub() Ui.Drive(AddressOf frmMain.Main,
                     Sub(frm)
                         Dim dlg As frmMain = frm
                         Assert.Equal("PrideTor Addin-Manager", dlg.Text.Trim)
@@ -21,11 +16,8 @@ Public Class StartTests
                         Assert.True(dlg.cmdOK.Enabled)
                         dlg.txtName.Text = ""
                         dlg.Close()
-                    End Sub)
-            Next
-        Finally
-            Thread.CurrentThread.CurrentUICulture = before
-        End Try
+                    End Sub))
+        Next
     End Sub
 
 End Class

@@ -23,26 +23,44 @@ Friend Module Ui
                         If (Now - started).TotalSeconds < 20 Then Return
                         failure = New TimeoutException("Window left open: " & If(top Is Nothing, "none", top.Text))
                     End If
-                    If failure Is Nothing Then
-                        handled = top
-                        done += 1
-                        Try
-                            steps(done - 1)(top)
-                        Catch ex As Exception
-                            failure = ex
-                        End Try
-                    End If
                     If failure IsNot Nothing Then
                         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
                             frm.Close()
                         Next
+                        Return
                     End If
+                    handled = top
+                    Dim [step] As Action(Of Form) = steps(done)
+                    done += 1
+                    ' Posted, not called: Mono's timer does not tick again until this handler
+                    ' returns, and a window that the step opens needs its ticks.
+                    top.BeginInvoke(
+                        Sub()
+                            Try
+                                [step](top)
+                            Catch ex As Exception
+                                failure = ex
+                            End Try
+                        End Sub)
                 End Sub
             timer.Start()
             open()
         End Using
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
         Assert.Equal(steps.Length, done)
+    End Sub
+
+    ''' <summary>
+    ''' Runs act with the user interface language of this thread set to the given culture.
+    ''' </summary>
+    Friend Sub InLanguage(ByVal name As String, ByVal act As Action)
+        Dim before As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentUICulture
+        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(name)
+        Try
+            act()
+        Finally
+            Threading.Thread.CurrentThread.CurrentUICulture = before
+        End Try
     End Sub
 
     ''' <summary>
