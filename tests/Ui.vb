@@ -64,12 +64,11 @@ Friend Module Ui
     End Sub
 
     ''' <summary>
-    ''' The texts that a window shows: its title, its controls' texts, and the strings that
-    ''' its own class holds, where Mono's message box keeps the text that it draws.
+    ''' The texts of a message box: its title and the strings that its own class holds, where
+    ''' Mono's message box keeps the text that it draws.
     ''' </summary>
     Friend Function TextOf(ByVal frm As Form) As String
         Dim texts As New List(Of String) From {frm.Text}
-        texts.AddRange(frm.Controls.Cast(Of Control).Select(Function(c) c.Text))
         For Each field In frm.GetType.GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             If field.FieldType Is GetType(String) Then texts.Add(field.GetValue(frm))
         Next
