@@ -66,7 +66,7 @@ Friend Class frmMain
 
             My.Forms.frmMain.Display()
         Catch ex As Exception
-            MsgBox(ex)
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -292,6 +292,7 @@ Friend Class frmMain
                 PrideTor.Log.WriteMsg(GetResource(3001), regMS1.Name) 'Gelöscht
             End If
         Catch ex As Exception
+        Finally
             Try
                 If regMS1 IsNot Nothing Then
                     regMS1.Close()
@@ -316,8 +317,9 @@ Friend Class frmMain
         id = id.ToLower & ".connect"
 
         Try
-            ' Opening for writing needs write access to the local machine hive. Without it the
-            ' open fails, the error is dropped silently and loadBehaviorSet stays unchanged.
+            ' Writing needs write access to the local machine hive. Without it the open, or under
+            ' Mono the Flush, fails and Execute logs and shows the error; loadBehaviorSet stays
+            ' unchanged.
             regMS = PrideTor.Registry.LocaleMachine.Key.OpenSubKey(key, True)
             If regMS Is Nothing Then Exit Sub
             If regMS.SubKeyCount > 0 Then
@@ -325,10 +327,11 @@ Friend Class frmMain
                 If regMS1 Is Nothing Then Exit Sub
                 ' An Integer is stored as a REG_DWORD value.
                 regMS1.SetValue("LoadBehavior", 3)
+                regMS1.Flush()
                 loadBehaviorSet = True
                 PrideTor.Log.WriteMsg(GetResource(3007), regMS1.Name) 'LoadBehavior auf 3 gesetzt
             End If
-        Catch ex As Exception
+        Finally
             Try
                 If regMS1 IsNot Nothing Then
                     regMS1.Close()
