@@ -62,8 +62,6 @@ Friend Class frmMain
     Friend Shared Sub Main()
         ' Display logs and rethrows its own errors, so they also end up in this message box.
         Try
-            Dim dlg As New frmMain
-
             My.Forms.frmMain.Display()
         Catch ex As Exception
             MsgBox(ex.Message)
