@@ -215,7 +215,7 @@ Friend Class frmMain
         Dim counter As Integer
         Dim folder As String = ""
         Dim asValue As Object = Nothing
-        Dim subKey As String = ""
+        Dim valueName As String = ""
         Dim idConnect As String
 
         idConnect = id.ToLower & ".connect"
@@ -232,23 +232,23 @@ Friend Class frmMain
                     ' not yet visited. GetValueNames is read again on each pass to follow the
                     ' deletions.
                     For i As Integer = regMS.ValueCount - 1 To 0 Step -1
-                        subKey = regMS.GetValueNames()(i)
-                        If subKey.ToLower = idConnect Then
-                            regMS.DeleteValue(subKey)
+                        valueName = regMS.GetValueNames()(i)
+                        If valueName.ToLower = idConnect Then
+                            regMS.DeleteValue(valueName)
                             valueDeleted = True
-                            PrideTor.Log.WriteMsg(GetResource(3001), regMS.Name & "\" & subKey) 'Gelöscht
+                            PrideTor.Log.WriteMsg(GetResource(3001), regMS.Name & "\" & valueName) 'Gelöscht
                             ' Continue For skips only to the next value, not to the next
                             ' version.
                             Continue For
                         Else
-                            asValue = regMS.GetValue(subKey)
+                            asValue = regMS.GetValue(valueName)
                             ' Only binary data, returned as a byte array, is searched for the
                             ' DLL name. Strings and numbers are left alone.
                             If IsArray(asValue) Then
                                 If PrideTor.Convert.ByteToString(asValue).ToLower.IndexOf(id) > -1 Then
-                                    regMS.DeleteValue(subKey)
+                                    regMS.DeleteValue(valueName)
                                     valueDeleted = True
-                                    PrideTor.Log.WriteMsg(GetResource(3001), regMS.Name & "\" & subKey) 'Gelöscht
+                                    PrideTor.Log.WriteMsg(GetResource(3001), regMS.Name & "\" & valueName) 'Gelöscht
                                 End If
                             End If
                         End If
@@ -272,7 +272,7 @@ Friend Class frmMain
     ''' </summary>
     Private Sub FindAndDeleteKey(ByVal key As String, ByVal id As String, ByRef valueDeleted As Boolean)
         Dim regMS As RegistryKey = Nothing
-        Dim regMS1 As RegistryKey = Nothing
+        Dim regAddin As RegistryKey = Nothing
 
         id = id.ToLower & ".connect"
 
@@ -281,19 +281,19 @@ Friend Class frmMain
             If regMS Is Nothing Then Exit Sub
             If regMS.SubKeyCount > 0 Then
                 ' Opened read-only, only to test that the key exists and to log its name.
-                regMS1 = regMS.OpenSubKey(id)
-                If regMS1 Is Nothing Then Exit Sub
+                regAddin = regMS.OpenSubKey(id)
+                If regAddin Is Nothing Then Exit Sub
                 ' DeleteSubKey fails when the key has subkeys of its own. That failure, like
                 ' any other here, is dropped silently and valueDeleted stays as it was.
                 regMS.DeleteSubKey(id)
                 valueDeleted = True
-                PrideTor.Log.WriteMsg(GetResource(3001), regMS1.Name) 'Gelöscht
+                PrideTor.Log.WriteMsg(GetResource(3001), regAddin.Name) 'Gelöscht
             End If
         Catch ex As Exception
         Finally
             Try
-                If regMS1 IsNot Nothing Then
-                    regMS1.Close()
+                If regAddin IsNot Nothing Then
+                    regAddin.Close()
                 End If
             Catch : End Try
             Try
@@ -310,7 +310,7 @@ Friend Class frmMain
     ''' </summary>
     Private Sub SetLoadBehavior(ByVal key As String, ByVal id As String, ByRef loadBehaviorSet As Boolean)
         Dim regMS As RegistryKey = Nothing
-        Dim regMS1 As RegistryKey = Nothing
+        Dim regAddin As RegistryKey = Nothing
 
         id = id.ToLower & ".connect"
 
@@ -321,18 +321,18 @@ Friend Class frmMain
             regMS = PrideTor.Registry.LocaleMachine.Key.OpenSubKey(key, True)
             If regMS Is Nothing Then Exit Sub
             If regMS.SubKeyCount > 0 Then
-                regMS1 = regMS.OpenSubKey(id, True)
-                If regMS1 Is Nothing Then Exit Sub
+                regAddin = regMS.OpenSubKey(id, True)
+                If regAddin Is Nothing Then Exit Sub
                 ' An Integer is stored as a REG_DWORD value.
-                regMS1.SetValue("LoadBehavior", 3)
-                regMS1.Flush()
+                regAddin.SetValue("LoadBehavior", 3)
+                regAddin.Flush()
                 loadBehaviorSet = True
-                PrideTor.Log.WriteMsg(GetResource(3007), regMS1.Name) 'LoadBehavior auf 3 gesetzt
+                PrideTor.Log.WriteMsg(GetResource(3007), regAddin.Name) 'LoadBehavior auf 3 gesetzt
             End If
         Finally
             Try
-                If regMS1 IsNot Nothing Then
-                    regMS1.Close()
+                If regAddin IsNot Nothing Then
+                    regAddin.Close()
                 End If
             Catch : End Try
             Try
