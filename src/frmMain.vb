@@ -318,7 +318,7 @@ Friend Class frmMain
             ' Writing needs write access to the local machine hive. Without it the open, or under
             ' Mono the Flush, fails and Execute logs and shows the error; loadBehaviorSet stays
             ' unchanged.
-            regMS = PrideTor.Registry.LocaleMachine.Key.OpenSubKey(key, True)
+            regMS = PrideTor.Registry.LocalMachine.Key.OpenSubKey(key, True)
             If regMS Is Nothing Then Exit Sub
             If regMS.SubKeyCount > 0 Then
                 regAddin = regMS.OpenSubKey(id, True)

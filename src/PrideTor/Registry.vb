@@ -12,7 +12,7 @@ Namespace Global.PrideTor
             End Property
         End Class
 
-        Friend NotInheritable Class LocaleMachine
+        Friend NotInheritable Class LocalMachine
             Friend Shared ReadOnly Property Key As RegistryKey
                 Get
                     Return Microsoft.Win32.Registry.LocalMachine
