@@ -26,7 +26,7 @@ Class Settings
     Friend Function IsReadOnly(ByVal Fullname As String) As Boolean
         ' An empty name counts as writable.
         If Fullname.Length > 0 Then
-            Dim MyFile As New File(Fullname)
+            Dim MyFile As New IO.FileInfo(Fullname)
             ' Read-only here means the user can neither create nor edit the file in its
             ' folder.
             Return Not PrideTor.Folder.UserCanCreateOrEditFile(MyFile.Directory.FullName, MyFile.Name)

@@ -32,27 +32,4 @@ Namespace Global.PrideTor
 
     End Class
 
-    ''' <summary>
-    ''' A file given by its full name.
-    ''' </summary>
-    Friend Class File
-        Private ReadOnly _info As FileInfo
-
-        Friend Sub New(ByVal fullname As String)
-            _info = New FileInfo(fullname)
-        End Sub
-
-        Friend ReadOnly Property Directory As DirectoryInfo
-            Get
-                Return _info.Directory
-            End Get
-        End Property
-
-        Friend ReadOnly Property Name As String
-            Get
-                Return _info.Name
-            End Get
-        End Property
-    End Class
-
 End Namespace
